@@ -42,9 +42,9 @@ Public Class JobTests
     End Function
 
     ' Runs a bash line of xdotool calls in the background, to act on the display while a test waits.
-    Private Shared Function Xdotool(script As String) As Process
-        Return Process.Start(New ProcessStartInfo("bash", "-c """ & script & """") With {.UseShellExecute = False})
-    End Function
+    Private Shared Sub Xdotool(script As String)
+        Process.Start(New ProcessStartInfo("bash", "-c """ & script & """") With {.UseShellExecute = False})
+    End Sub
 
     <Fact>
     Public Sub StartListsSevenNamesFromSaveData()
