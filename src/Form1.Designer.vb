@@ -93,7 +93,7 @@ Partial Class Form1
         '
         Me.OpenFileDialog1.DefaultExt = "txt"
         Me.OpenFileDialog1.FileName = "OpenFileDialog1"
-        Me.OpenFileDialog1.Filter = """textファイル|*txt"""
+        Me.OpenFileDialog1.Filter = "textファイル|*.txt"
         '
         'Form1
         '

@@ -104,8 +104,7 @@ Public Class Form1
         With openFileDialog1
             .Filter = "txt files (*.txt)|*.txt|All files (*.*)|*.*"
             .FilterIndex = 1
-            ' RestoreDirectory puts the working directory back after the dialog, which the bare
-            ' file names copied in Button2_Click rely on.
+            ' RestoreDirectory puts the working directory back after the dialog.
             .RestoreDirectory = True
         End With
 
@@ -151,10 +150,10 @@ Public Class Form1
             ' Full path for the same reason as in Form1_Load; the profile writes below go to this
             ' file beside the executable.
             iniFileName2 = strPath + iniFileName2
-            ' Only the bare name is passed here, so the copy and the backup resolve against the
-            ' working directory rather than StartupPath. The backup is taken before anything is
-            ' zeroed, so OwnMaterial.ini.org keeps the counts from before this conversion.
-            FileCopy("OwnMaterial.ini", "OwnMaterial.ini.org")
+            ' The backup is taken beside the executable, of the same file that is written below,
+            ' before anything is zeroed, so OwnMaterial.ini.org keeps the counts from before this
+            ' conversion.
+            FileCopy(Path.Combine(Application.StartupPath, "OwnMaterial.ini"), Path.Combine(Application.StartupPath, "OwnMaterial.ini.org"))
 
             Dim strFilePath As String
             l2log = TextBox1.Text
@@ -235,10 +234,10 @@ Public Class Form1
                 ' sd grows by one element per line read, so it holds every parsed line, matched or
                 ' not.
                 ReDim Preserve sd(i)
-                ' Each line is expected as "name,count". A line without a comma has no str(1) and
-                ' throws, and a count that does not convert to Single throws, leaving the keys
-                ' already written in place.
+                ' Each line is expected as "name,count". A line without a comma, such as a blank
+                ' line, or whose count is not a number is skipped like an unknown name.
                 Dim str() As String = Split(sr.ReadLine(), ",")
+                If str.Length < 2 OrElse Not IsNumeric(str(1)) Then Continue While
                 sd(i).m_nam = str(0)
                 ' The count passes through Single and back to a string, so whole counts up to
                 ' 16,777,216 are written exactly, e.g. "250" is written as "250".

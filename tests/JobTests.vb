@@ -1,5 +1,6 @@
 ' One test a job of ../shared/JOBS.md, through Form1 as the program runs it, on files written beside
-' the test exe: Application.StartupPath and the working directory are both the test output folder.
+' the test exe: Application.StartupPath is the test output folder, as is the working directory unless
+' a test moves it.
 Public Class JobTests
     Private ReadOnly dir As String = Application.StartupPath
 
@@ -61,12 +62,15 @@ Public Class JobTests
             "30=9" & vbCrLf & "[キャラ別所持数4]" & vbCrLf & "2=5" & vbCrLf
         File.WriteAllText(Path.Combine(dir, "OwnMaterial.ini"), before)
         Dim log = Path.Combine(dir, "log.txt")
-        File.WriteAllLines(log, {"幹,250", "鋼鉄,12", "不明な品,9", "ジェムストーン：Sグレード,4", "幹,300"})
+        File.WriteAllLines(log, {"幹,250", "", "鋼鉄,12", "不明な品,9", "ジェムストーン：Sグレード,4", "幹,300"})
+        ' Started from another working directory: the backup is still of the file beside the exe.
+        Directory.SetCurrentDirectory(Directory.CreateDirectory(Path.Combine(dir, "elsewhere")).FullName)
         Using f = Start("")
             CType(f.Controls("ComboBox1"), ComboBox).SelectedIndex = 2
             f.Controls("TextBox1").Text = log
             Assert.True(ClickAndClose(f, "Button2"))
         End Using
+        Directory.SetCurrentDirectory(dir)
         Assert.Equal(before, File.ReadAllText(Path.Combine(dir, "OwnMaterial.ini.org")))
         Dim now = ReadIni("OwnMaterial.ini"), old = ReadIni("OwnMaterial.ini.org")
         Dim expected = Enumerable.Range(0, 59).ToDictionary(Function(k) k.ToString(), Function(k) "0")
