@@ -155,14 +155,12 @@ Public Class Form1
             ' conversion.
             FileCopy(Path.Combine(Application.StartupPath, "OwnMaterial.ini"), Path.Combine(Application.StartupPath, "OwnMaterial.ini.org"))
 
-            Dim strFilePath As String
             l2log = TextBox1.Text
-            strFilePath = l2log
             ' The log is opened before any key is zeroed, so a missing log file throws after the
             ' backup but before the counts are touched. Encoding.Default is the system ANSI code
             ' page, so the log must be in that encoding for the names to match.
             Dim sr As New StreamReader( _
-            strFilePath, System.Text.Encoding.Default)
+            l2log, System.Text.Encoding.Default)
 
             Dim ret As Integer
             ' Every key 0 to 58 of the chosen character is reset first, so a material absent from
@@ -370,8 +368,7 @@ Public Class Form1
                 i = i + 1
             End While
             sr.Close()
-            Dim msg As String = "変換終了"
-            MessageBox.Show(msg)
+            MessageBox.Show("変換終了")
         End If
     End Sub
 
