@@ -1,6 +1,6 @@
-' One test a job of ../shared/JOBS.md, through Form1 as the program runs it, on files written beside
-' the test exe: Application.StartupPath is the test output folder, as is the working directory unless
-' a test moves it.
+' One test for each job of the program (start, choose and convert, browse, exit), through Form1 as
+' the program runs it, on files written beside the test exe: Application.StartupPath is the test
+' output folder, as is the working directory unless a test moves it.
 Public Class JobTests
     Private ReadOnly dir As String = Application.StartupPath
 
